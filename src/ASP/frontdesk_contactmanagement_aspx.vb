@@ -1029,7 +1029,7 @@ Namespace ASP
             parser.AddParsedSubObject(BuildControlSearchListDiv())
             ' Both dialog divs start with display: none and stay hidden until client script shows
             ' them.
-            parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                <div id=""dialog-initdatacontactgroup"" title=""Contact Groups"" style=""display: none;"">" & vbCrLf &
+            parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                <div id=""login-box1"" title=""Contact Groups"" style=""display: none;"">" & vbCrLf &
                 "                    <table style=""width: 100%;"">" & vbCrLf &
                 "                        <tr>" & vbCrLf &
                 "                            <td>" & vbCrLf &
@@ -1125,9 +1125,9 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        </li>" & vbCrLf &
                 "                    </ul>" & vbCrLf &
                 "                </div>" & vbCrLf &
-                "                <div id=""dialog-initdatacongroup"" title=""Contact Groups"" style=""display: none;"">" & vbCrLf &
+                "                <div id=""login-box2"" title=""Contact Groups"" style=""display: none;"">" & vbCrLf &
                 "                    <table style=""width: 100%;"">" & vbCrLf &
-                "                        <tr>" & vbCrLf &
+                "                        <tr id=""trGrp1"">" & vbCrLf &
                 "                            <td>" & vbCrLf &
                 "                                Contact Group Name *" & vbCrLf &
                 "                            </td>" & vbCrLf &
@@ -1136,7 +1136,7 @@ Namespace ASP
             parser.AddParsedSubObject(BuildControltxtCGConName())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            </td>" & vbCrLf &
                 "                        </tr>" & vbCrLf &
-                "                        <tr>" & vbCrLf &
+                "                        <tr id=""trGrp2"">" & vbCrLf &
                 "                            <td>" & vbCrLf &
                 "                                Status" & vbCrLf &
                 "                            </td>" & vbCrLf &
@@ -1145,7 +1145,7 @@ Namespace ASP
             parser.AddParsedSubObject(BuildControlcmbGroupStatus())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            </td>" & vbCrLf &
                 "                        </tr>" & vbCrLf &
-                "                        <tr>" & vbCrLf &
+                "                        <tr id=""trGrp3"">" & vbCrLf &
                 "                            <td>" & vbCrLf &
                 "                                Contact Group" & vbCrLf &
                 "                            </td>" & vbCrLf &
@@ -1522,6 +1522,8 @@ Namespace ASP
             ' postback on the page, after the default 500 ms delay.
             parser.AddParsedSubObject(BuildControldivLoadMessage())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    <div style=""height: 100%; width: 100%;"">" & vbCrLf &
+                "        <input type=""button"" id=""addGrp"" class=""NewButton"" value=""New Contact"" />" & vbCrLf &
+                "        <input type=""button"" id=""btnContactGroups"" class=""NewButton"" value=""Contact Groups"" />" & vbCrLf &
                 "        "))
             parser.AddParsedSubObject(BuildControlUpdatePanel1())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        "))

@@ -34,6 +34,8 @@
         </ProgressTemplate>
     </asp:UpdateProgress>
     <div style="height: 100%; width: 100%;">
+        <input type="button" id="addGrp" class="NewButton" value="New Contact" />
+        <input type="button" id="btnContactGroups" class="NewButton" value="Contact Groups" />
         <asp:UpdatePanel ID="UpdatePanel1" runat="server">
             <ContentTemplate>
                 <div id="PatientSearch" runat="server" style="color: #000; height: 100%; width: 100%;
@@ -164,7 +166,7 @@
                         </asp:GridView>
                     </div>
                 </div>
-                <div id="dialog-initdatacontactgroup" title="Contact Groups" style="display: none;">
+                <div id="login-box1" title="Contact Groups" style="display: none;">
                     <table style="width: 100%;">
                         <tr>
                             <td>
@@ -262,9 +264,9 @@
                         </li>
                     </ul>
                 </div>
-                <div id="dialog-initdatacongroup" title="Contact Groups" style="display: none;">
+                <div id="login-box2" title="Contact Groups" style="display: none;">
                     <table style="width: 100%;">
-                        <tr>
+                        <tr id="trGrp1">
                             <td>
                                 Contact Group Name *
                             </td>
@@ -273,7 +275,7 @@
                                     id="txtCGConName" runat="server" value="" placeholder="Add New Contact Group">
                             </td>
                         </tr>
-                        <tr>
+                        <tr id="trGrp2">
                             <td>
                                 Status
                             </td>
@@ -284,7 +286,7 @@
                                 </select>
                             </td>
                         </tr>
-                        <tr>
+                        <tr id="trGrp3">
                             <td>
                                 Contact Group
                             </td>

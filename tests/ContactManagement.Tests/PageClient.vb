@@ -5,7 +5,7 @@
 ''' </summary>
 Public Class PageClient
 
-    Private Shared ReadOnly PageUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("WEB_PORT"), "8080") & "/FrontDesk/ContactManagement.aspx"
+    Public Shared ReadOnly PageUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("WEB_PORT"), "8080") & "/FrontDesk/ContactManagement.aspx"
     Private ReadOnly _client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer()})
 
     Public Property Html As String

@@ -18,4 +18,17 @@ Public Class PageTests
         Assert.Contains(inactive, page.Options("cmbCGConGroup"))
     End Sub
 
+    <Fact>
+    Public Sub ThePageServesTheScriptsStylesAndImageItsDialogsUse()
+        Dim page As New PageClient()
+        Assert.Contains("id=""login-box1""", page.Html)
+        Assert.Contains("id=""login-box2""", page.Html)
+        Using client As New HttpClient()
+            For Each link As String In {"../resources/JQuery/jquery-1.11.3.min.js", "js/Common/common.js", "js/ContactManagement.js", "../Theme/Patient_Management.css", "../img/Edit.png"}
+                Assert.Contains(link, page.Html)
+                Assert.Equal(HttpStatusCode.OK, client.GetAsync(New Uri(New Uri(PageClient.PageUrl), link)).Result.StatusCode)
+            Next
+        End Using
+    End Sub
+
 End Class
