@@ -89,6 +89,15 @@ Public Class ContactsTests
         Assert.Equal(0L, PageClient.Sql("SELECT COUNT(*) FROM CONTACTS WHERE COC_ALTCONTACT = @p0", mark))
     End Sub
 
+    ''' <summary>Searches the contacts marked so, then clicks the edit image of the one with this code.</summary>
+    Private Shared Function OpenForEdit(ByVal mark As String, ByVal code As Integer) As PageClient
+        Dim page As New PageClient()
+        Search(page, "txtProviderName", mark)
+        Dim image As String = Regex.Matches(page.Html, "name=""(grdContacts\$\w+\$imgEdit)""")(page.GridCodes.IndexOf(code)).Groups(1).Value
+        page.Post("", "", image & ".x", "7", image & ".y", "7")
+        Return page
+    End Function
+
     <Fact>
     Public Sub EditingAContactFillsTheDialogAndUpdatesThatContact()
         Dim mark As String = PageClient.Mark()
@@ -96,11 +105,7 @@ Public Class ContactsTests
         Dim other As Integer = PageClient.AddGroup(mark & "B", "Y")
         Dim neighbour As Integer = PageClient.AddContact(group, mark & " ONE", "WEST", "Y")
         Dim code As Integer = PageClient.AddContact(group, mark & " TWO", "EAST", "Y")
-        Dim page As New PageClient()
-        Search(page, "txtProviderName", mark)
-
-        Dim image As String = Regex.Matches(page.Html, "name=""(grdContacts\$\w+\$imgEdit)""")(page.GridCodes.IndexOf(code)).Groups(1).Value
-        page.Post("", "", image & ".x", "7", image & ".y", "7")
+        Dim page As PageClient = OpenForEdit(mark, code)
 
         Assert.Equal({CStr(group), mark & " TWO", "PERSON", "0441234567", "9876543210", "a@b.com", "EAST", "ADDRESS", "ALT", "Y", "Y", CStr(code)},
             {"cmbConGrop", "txtName", "txtContactPerson", "txtPhone", "txtMobile", "txtEmail", "txtCGLocation", "txtAddress", "txtAltContacts", "cmbStatus", "hidEdit", "hdCon_Code"}.Select(AddressOf page.Value))
@@ -110,6 +115,19 @@ Public Class ContactsTests
         Assert.Contains("Info: Contact updated successfully.", page.Messages)
         Assert.Equal(other & "|" & mark & " THREE|PERSON|0441234567|9876543210|a@b.com|EAST|ADDRESS|ALT|N", Contact(code))
         Assert.Equal(group & "|" & mark & " ONE|PERSON|0441234567|9876543210|a@b.com|WEST|ADDRESS|ALT|Y", Contact(neighbour))
+    End Sub
+
+    <Fact>
+    Public Sub SavingAContactThatIsGoneReportsTheFailure()
+        Dim mark As String = PageClient.Mark()
+        Dim code As Integer = PageClient.AddContact(PageClient.AddGroup(mark, "Y"), mark, "EAST", "Y")
+        Dim page As PageClient = OpenForEdit(mark, code)
+        PageClient.Sql("DELETE FROM CONTACTS WHERE CON_CODE = @p0", code)
+
+        page.Post("btnContactsSave", "")
+
+        Assert.Equal({"Error: Failed to update contacs try again"}, page.Messages)
+        Assert.Equal(0L, PageClient.Sql("SELECT COUNT(*) FROM CONTACTS WHERE COC_NAME = @p0", mark))
     End Sub
 
     <Fact>
