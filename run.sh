@@ -15,6 +15,8 @@ PACKAGES="mono-fastcgi-server4 libmono-system-web-extensions4.0-cil libmono-syst
 PAGE=http://127.0.0.1:$WEB_PORT/FrontDesk/ContactManagement.aspx
 
 setting() { grep -o 'connectionString="[^"]*"' src/Web.config | tr '";' '\n\n' | sed -n "s/^$1=//p"; }
+# The PostgreSQL cluster (version and name) that listens on the connection string's port.
+cluster() { pg_lsclusters --no-header | awk -v p="$(setting Port)" '$3 == p { print $1 " " $2; exit }'; }
 
 install() {
     local pkg missing=""
@@ -36,9 +38,8 @@ build() {
 
 database() {
     local port=$(setting Port) db=$(setting Database) user=$(setting Username) password=$(setting Password)
-    local cluster=$(pg_lsclusters --no-header | awk -v p="$port" '$3 == p { print $1 " " $2; exit }')
-    if ! pg_lsclusters --no-header | awk -v p="$port" '$3 == p' | grep -q online; then
-        pg_ctlcluster $cluster start
+    if ! pg_ctlcluster $(cluster) status >/dev/null; then
+        pg_ctlcluster $(cluster) start
         touch "$RUN/postgresql-started"
     fi
     local admin="runuser -u postgres -- psql -p $port -v ON_ERROR_STOP=1 -qtA"
@@ -85,7 +86,7 @@ stop() {
     [ -f "$RUN/fastcgi.pid" ] && kill "$(cat "$RUN/fastcgi.pid")" 2>/dev/null || true
     rm -f "$RUN/fastcgi.pid"
     if [ -f "$RUN/postgresql-started" ]; then
-        pg_ctlcluster $(pg_lsclusters --no-header | awk -v p="$(setting Port)" '$3 == p { print $1 " " $2; exit }') stop
+        pg_ctlcluster $(cluster) stop
         rm -f "$RUN/postgresql-started"
     fi
 }
