@@ -103,7 +103,7 @@ Public Class FrontDesk_switchboard
                 objMgr = Nothing
                 objDto = Nothing
             Catch ex As Exception
-                _grenscript.RunScript(Me, "ShowError('Warning','" & ex.Message & "');", True)
+                _grenscript.RunScript(Me, "ShowError('Warning','" & HttpUtility.JavaScriptStringEncode(ex.Message) & "');", True)
             End Try
         End If
         hidGrpEdit.Value = "N"
@@ -135,7 +135,7 @@ Public Class FrontDesk_switchboard
     ''' <param name="Phone">The phone.</param>
     ''' <returns></returns>
     Private Function MobileNumberValida(ByVal Phone As String) As Boolean
-        Static re As New System.Text.RegularExpressions.Regex("^[0-9]{10}")
+        Static re As New System.Text.RegularExpressions.Regex("^[0-9]{10}$")
         Return re.IsMatch(Phone)
     End Function
     ''' <summary>
@@ -256,7 +256,7 @@ Public Class FrontDesk_switchboard
                 Else
                     _grenscript.RunScript(Me, "ShowError('Error','Failed to add contacs try again');", True)
                     _grenscript.RunScript(Me, "$('#btnContactsSave').attr('disabled', false);", True)
-                    txtCGConName.Focus()
+                    txtName.Focus()
                 End If
             End If
             objManager = Nothing
@@ -360,7 +360,7 @@ Public Class FrontDesk_switchboard
             _grenscript.RunScript(Me, "$('#SearchListDiv').show();", True)
             objBll = Nothing
         Catch ex As Exception
-            dt.Dispose()
+            If dt IsNot Nothing Then dt.Dispose()
             _grenscript.AddToLogFile(("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl), ex, "", "")
             _grenscript.RunScript(Me, "ShowError('Warning','Failed to search contacts');", False)
 
@@ -568,7 +568,9 @@ Public Class FrontDesk_switchboard
 
                 _grenscript.RunScript(Me, "$('#addGrp').click();", True)
             Catch ex As Exception
-                dt.Dispose()
+                If dt IsNot Nothing Then dt.Dispose()
+                _grenscript.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+                _grenscript.RunScript(Me, "ShowError('Warning','Failed to load the contact');", False)
             Finally
 
             End Try

@@ -1,3 +1,6 @@
+' One test takes the CONTACTS table away for a moment, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class ContactsTests
 
     Private Shared Sub Search(ByVal page As PageClient, ParamArray values() As String)
@@ -30,6 +33,18 @@ Public Class ContactsTests
         Search(page, "cmbSerGroup", "", "cmbStatusMainSearch", "Y", "txtProviderName", mark & " DELTA")
         Assert.Empty(page.GridCodes)
         Assert.Contains("Warning: No contacts found in given criteria", page.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ASearchTheDatabaseFailsReportsTheFailure()
+        Dim page As New PageClient()
+        PageClient.Sql("ALTER TABLE CONTACTS RENAME TO CONTACTS_AWAY")
+        Try
+            Search(page, "txtProviderName", PageClient.Mark())
+        Finally
+            PageClient.Sql("ALTER TABLE CONTACTS_AWAY RENAME TO CONTACTS")
+        End Try
+        Assert.Equal({"Warning: Failed to search contacts"}, page.Messages)
     End Sub
 
     <Fact>
@@ -75,6 +90,7 @@ Public Class ContactsTests
         Dim cases As String()() = {
             New String() {"txtEmail", "desk@clinic", "Enter a valid email"},
             New String() {"txtMobile", "987654321", "Enter a 10 digit mobile number"},
+            New String() {"txtMobile", "98765432101", "Enter a 10 digit mobile number"},
             New String() {"txtPhone", "044-12345", "Enter a valid phone number"},
             New String() {"txtName", " ", "Enter provider name"},
             New String() {"txtContactPerson", "", "Enter contact person"},
