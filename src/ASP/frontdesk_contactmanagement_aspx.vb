@@ -306,7 +306,6 @@ Namespace ASP
 
         Public Sub DataBindingContactsCodeHidden(ByVal sender As Object, ByVal e As EventArgs)
             Dim hidden As HiddenField = CType(sender, HiddenField)
-            Dim container As IDataItemContainer = CType(hidden.BindingContainer, IDataItemContainer)
             ' Page.Eval reads from the data item currently being bound, here the contact row.
             ' Convert.ToString turns DBNull and Nothing into an empty string, so a missing
             ' CON_CODE leaves the field empty instead of failing. The value posts back with the
@@ -369,7 +368,6 @@ Namespace ASP
 
         Public Sub DataBindingProviderNameLabel(ByVal sender As Object, ByVal e As EventArgs)
             Dim nameLabel As Label = CType(sender, Label)
-            Dim container As IDataItemContainer = CType(nameLabel.BindingContainer, IDataItemContainer)
             ' A null COC_NAME renders as an empty label, not an error, for the same
             ' Convert.ToString reason.
             nameLabel.Text = Convert.ToString(Me.Eval("COC_NAME"), CultureInfo.CurrentCulture)
@@ -413,7 +411,6 @@ Namespace ASP
 
         Public Sub DataBindingContactPersonLabel(ByVal sender As Object, ByVal e As EventArgs)
             Dim personLabel As Label = CType(sender, Label)
-            Dim container As IDataItemContainer = CType(personLabel.BindingContainer, IDataItemContainer)
             ' Same rule for COC_CONTACTPERSON: null becomes an empty label.
             personLabel.Text = Convert.ToString(Me.Eval("COC_CONTACTPERSON"), CultureInfo.CurrentCulture)
         End Sub
@@ -532,7 +529,6 @@ Namespace ASP
 
         Public Sub DataBindingAddressLabel(ByVal sender As Object, ByVal e As EventArgs)
             Dim addressLabel As Label = CType(sender, Label)
-            Dim container As IDataItemContainer = CType(addressLabel.BindingContainer, IDataItemContainer)
             ' Same rule for COC_ADDRESS: null becomes an empty label.
             addressLabel.Text = Convert.ToString(Me.Eval("COC_ADDRESS"), CultureInfo.CurrentCulture)
         End Sub
@@ -575,7 +571,6 @@ Namespace ASP
 
         Public Sub DataBindingAltContactLabel(ByVal sender As Object, ByVal e As EventArgs)
             Dim altLabel As Label = CType(sender, Label)
-            Dim container As IDataItemContainer = CType(altLabel.BindingContainer, IDataItemContainer)
             ' Same rule for COC_ALTCONTACT: null becomes an empty label.
             altLabel.Text = Convert.ToString(Me.Eval("COC_ALTCONTACT"), CultureInfo.CurrentCulture)
         End Sub
@@ -1594,10 +1589,6 @@ Namespace ASP
         Public Overrides Function GetTypeHashCode() As Integer
             Return 710299014
         End Function
-
-        Public Overrides Sub ProcessRequest(ByVal context As HttpContext)
-            MyBase.ProcessRequest(context)
-        End Sub
 
     End Class
 
