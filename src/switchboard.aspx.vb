@@ -152,8 +152,7 @@ Public Class FrontDesk_switchboard
         Dim blnChk As Boolean = False
 
         If txtEmail.Value.Trim.Length > 0 Then
-            Dim b As Boolean = IsEmail(txtEmail.Value.Trim)
-            If b = False Then
+            If IsEmail(txtEmail.Value.Trim) = False Then
                 _grenscript.RunScript(Me, "ShowError('Warning','Enter a valid email');", True)
                 _grenscript.RunScript(Me, "$('#login-box1').show();$('#login-box1').css('margin-top','-16%');$('#login-box1').css('margin-left','-29%');", True)
                 txtEmail.Focus()
@@ -163,10 +162,7 @@ Public Class FrontDesk_switchboard
         End If
 
         If txtMobile.Value.Length > 0 Then
-            Dim objGen As New GenFunction
-            Dim bln1 As Boolean
-            bln1 = MobileNumberValida(txtMobile.Value.Trim)
-            If bln1 = False Then
+            If MobileNumberValida(txtMobile.Value.Trim) = False Then
                 _grenscript.RunScript(Me, "ShowError('Warning','Enter a 10 digit mobile number');", True)
                 _grenscript.RunScript(Me, "$('#login-box1').show();$('#login-box1').css('margin-top','-16%');$('#login-box1').css('margin-left','-29%');", True)
                 txtMobile.Focus()
@@ -175,8 +171,7 @@ Public Class FrontDesk_switchboard
             End If
         End If
         If txtPhone.Value.Length > 0 Then
-            Dim b2 As Boolean = PhoneNumberValida(txtPhone.Value.Trim)
-            If b2 = False Then
+            If PhoneNumberValida(txtPhone.Value.Trim) = False Then
                 _grenscript.RunScript(Me, "ShowError('Warning','Enter a valid phone number');", True)
                 _grenscript.RunScript(Me, "$('#login-box1').show();$('#login-box1').css('margin-top','-16%');$('#login-box1').css('margin-left','-29%');", True)
                 txtPhone.Focus()
@@ -323,7 +318,6 @@ Public Class FrontDesk_switchboard
                 sWhere = sWhere.Substring(0, sWhere.Length - 3)
             End If
 
-            Dim dc As New DataColumn
             dt = Nothing
             dt = objBll.GetContacts(sWhere)
             If IsNothing(dt) Then
@@ -361,7 +355,7 @@ Public Class FrontDesk_switchboard
             objBll = Nothing
         Catch ex As Exception
             If dt IsNot Nothing Then dt.Dispose()
-            _grenscript.AddToLogFile(("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl), ex, "", "")
+            _grenscript.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             _grenscript.RunScript(Me, "ShowError('Warning','Failed to search contacts');", False)
 
         End Try
@@ -512,7 +506,7 @@ Public Class FrontDesk_switchboard
                     If .Rows(0).Item(1) Is DBNull.Value Then
                         cmbConGrop.Value = ""
                     Else
-                        cmbConGrop.Value = CStr(CInt(Convert.ToInt16(.Rows(0).Item(1))))
+                        cmbConGrop.Value = CStr(.Rows(0).Item(1))
                     End If
                     If .Rows(0).Item(2) Is DBNull.Value Then
                         txtName.Value = ""
